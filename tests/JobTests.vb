@@ -1,11 +1,49 @@
+Imports System.Reflection
 Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Drives frmMain through its own buttons, as a user does.
+' Drives frmMain through its own buttons, as a user does, with the analyzers of the stand-in
+' stubs/SiUSBXp named by SIUSBXP_DEVICES and the sheet printed by the stand-in stubs/Excel.
 Public Class JobTests
+    Private Const Prompt = "PRESS AND HOLD 'LIGHT' BUTTON ON ANALYZER UNTIL IT'S DISPLAY FLASHES THEN PRESS OK"
+
     Private Shared Function Button(Form As frmMain, Name As String) As Button
         Return DirectCast(Form.Controls.Find(Name, True)(0), Button)
+    End Function
+
+    ' Clicks the button and answers each message box that opens, returning their texts.
+    Private Shared Function ClickAnswering(Clicked As Button) As List(Of String)
+        Dim Messages As New List(Of String)
+        Dim Answer As New Timer With {.Interval = 20}
+        AddHandler Answer.Tick,
+            Sub()
+                For Each Open As Form In Application.OpenForms
+                    If Open.Modal Then
+                        Dim Text = Open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                        Messages.Add(CStr(Text.GetValue(Open)))
+                        Open.Close()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        Answer.Start()
+        Clicked.PerformClick()
+        Answer.Dispose()
+        Return Messages
+    End Function
+
+    ' Shows a new window and clicks FIND ANALYZER AND DOWNLOAD DATA with these analyzer files.
+    Private Shared Function Download(Form As frmMain, Devices As String) As List(Of String)
+        Environment.SetEnvironmentVariable("SIUSBXP_DEVICES", Devices)
+        Form.Show()
+        Return ClickAnswering(Form.cmdUpdateDeviceList)
+    End Function
+
+    Private Shared Function AnalyzerFile(Name As String, Bytes As Byte()) As String
+        Dim Path = IO.Path.Combine(IO.Path.GetTempPath(), Name)
+        IO.File.WriteAllBytes(Path, Bytes)
+        Return Path
     End Function
 
     <Fact>
@@ -33,5 +71,34 @@ Public Class JobTests
         Form.Show()
         Form.cmdClose.PerformClick()
         Assert.True(Form.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadListsAnalyzersAndReadsTheFirst()
+        Dim Sent = Enumerable.Range(0, 1320).Select(Function(i) CByte(i Mod 251)).ToArray()
+        Dim Form As New frmMain
+        Dim Messages = Download(Form, AnalyzerFile("ANALYZER-A", Sent) & ":" & AnalyzerFile("ANALYZER-B", New Byte(1319) {}))
+        Assert.Equal({"ANALYZER-A", "ANALYZER-B"}, Form.cmbDevice.Items.Cast(Of String)())
+        Assert.Equal({Prompt, "DATA WAS READ SUCCESSFULLY"}, Messages)
+        Assert.Equal(Sent, Buf_W.Take(1320))
+        Assert.True(Button(Form, "Button3").Enabled)
+        Form.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DownloadFailuresLeaveExcelDisabled()
+        Dim Cases = {
+            (Devices:="", Listed:=0, Messages:=New String() {}),
+            (Devices:=IO.Path.Combine(IO.Path.GetTempPath(), "NO-SUCH-ANALYZER"), Listed:=1,
+             Messages:={"Hardware Error- Can't Open Device"}),
+            (Devices:=AnalyzerFile("SHORT", New Byte(98) {}), Listed:=1,
+             Messages:={Prompt, "NO DATA WAS SENT- IS UNIT ON AND IN MAIN MENU MODE?"})}
+        For Each Failure In Cases
+            Dim Form As New frmMain
+            Assert.Equal(Failure.Messages, Download(Form, Failure.Devices))
+            Assert.Equal(Failure.Listed, Form.cmbDevice.Items.Count)
+            Assert.False(Button(Form, "Button3").Enabled)
+            Form.Close()
+        Next
     End Sub
 End Class
