@@ -237,7 +237,7 @@ Public Class frmMain
         xlWorkSheet.Rows("2:110").HorizontalAlignment = Excel.Constants.xlRight
 
 
-        Dim buf_customer(11), buf_customer_tech(1) As Byte
+        Dim buf_customer(10), buf_customer_tech(1) As Byte
 
         Dim i, j, index, k, record, column As Integer
 

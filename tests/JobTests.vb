@@ -101,4 +101,40 @@ Public Class JobTests
             Form.Close()
         Next
     End Sub
+
+    <Fact>
+    Public Sub ExcelLaysOutTheDownloadedRecords()
+        ' Unused dates and empty readings are all 255. Record 0: an unused first entry, a dated
+        ' second entry with the readings 123 and empty, then an unused third entry.
+        Dim Sent = Enumerable.Repeat(CByte(255), 1320).ToArray()
+        Text.Encoding.ASCII.GetBytes("ACME HEATINBOB JONES  ").CopyTo(Sent, 0)
+        Dim Entry1 As Byte() = {24, 5, 17, 0, 123}
+        Entry1.CopyTo(Sent, 33)
+        Dim Form As New frmMain
+        Download(Form, AnalyzerFile("ANALYZER", Sent))
+
+        Dim Printed As New IO.StringWriter
+        Dim Shown = Console.Out
+        Console.SetOut(Printed)
+        Try
+            Button(Form, "Button3").PerformClick()
+        Finally
+            Console.SetOut(Shown)
+        End Try
+        Dim Cells As New Dictionary(Of String, String)
+        For Each Line In Printed.ToString().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Parts = Line.Split({" = "}, 2, StringSplitOptions.None)
+            Cells(Parts(0)) = Parts(1).TrimEnd(vbCr)
+        Next
+
+        Assert.Equal("Zalrirex Inc. A/C ANALYZER DATA", Cells("B1"))
+        Assert.Equal("ACME HEATIN", Cells("A3"))
+        Assert.Equal("BOB JONES  ", Cells("B12"))
+        Assert.Equal("--/--/----", Cells("C3"))
+        Assert.Equal("5/17/ 2024", Cells("C4"))
+        Assert.Equal("5/17/ 2024", Cells("C5"))
+        Assert.Equal("12.3", Cells("D4"))
+        Assert.Equal(" ", Cells("E4"))
+        Assert.True(Form.IsDisposed)
+    End Sub
 End Class
