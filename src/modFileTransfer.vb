@@ -161,7 +161,7 @@ Module modFileTransfer
 
             'get a byte
             If EOF(FileNum) = False Then
-                Byte_read = InputString(1, (FileNum))
+                Byte_read = InputString((FileNum), 1)
 
                 If Byte_read <> "" Then
                     Buffer(ByteIndex) = Asc(Byte_read)
