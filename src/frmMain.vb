@@ -122,6 +122,11 @@ Public Class frmMain
 
     End Sub
 
+    Private Sub frmMain_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        ' Excel is left running only once a sheet has been shown to the user.
+        If Not xlApp.Visible Then xlApp.Quit()
+    End Sub
+
 
     Private Sub txtTransfer_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub

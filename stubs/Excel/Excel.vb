@@ -5,6 +5,10 @@
 Public Class Application
     Public Property Visible As Boolean
     Public ReadOnly Property Workbooks As New Workbooks
+
+    ' No Excel process runs here, so there is nothing to end.
+    Public Sub Quit()
+    End Sub
 End Class
 
 Public Class ApplicationClass
