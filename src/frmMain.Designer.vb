@@ -25,7 +25,7 @@ Partial Class frmMain
         Me.CommonDialog1Open = New System.Windows.Forms.OpenFileDialog
         Me.cmdUpdateDeviceList = New System.Windows.Forms.Button
         Me.cmdClose = New System.Windows.Forms.Button
-        Me.Button3 = New System.Windows.Forms.Button
+        Me.cmdCreateExcelFile = New System.Windows.Forms.Button
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.Label1 = New System.Windows.Forms.Label
         Me.Panel1.SuspendLayout()
@@ -71,15 +71,15 @@ Partial Class frmMain
         Me.cmdClose.Text = "Close"
         Me.cmdClose.UseVisualStyleBackColor = False
         '
-        'Button3
+        'cmdCreateExcelFile
         '
-        Me.Button3.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button3.Location = New System.Drawing.Point(415, 143)
-        Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(189, 90)
-        Me.Button3.TabIndex = 20
-        Me.Button3.Text = "CREATE EXCEL FILE"
-        Me.Button3.UseVisualStyleBackColor = True
+        Me.cmdCreateExcelFile.Font = New System.Drawing.Font("Arial", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdCreateExcelFile.Location = New System.Drawing.Point(415, 143)
+        Me.cmdCreateExcelFile.Name = "cmdCreateExcelFile"
+        Me.cmdCreateExcelFile.Size = New System.Drawing.Size(189, 90)
+        Me.cmdCreateExcelFile.TabIndex = 20
+        Me.cmdCreateExcelFile.Text = "CREATE EXCEL FILE"
+        Me.cmdCreateExcelFile.UseVisualStyleBackColor = True
         '
         'Panel1
         '
@@ -87,7 +87,7 @@ Partial Class frmMain
         Me.Panel1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.Panel1.Controls.Add(Me.Label1)
         Me.Panel1.Controls.Add(Me.cmbDevice)
-        Me.Panel1.Controls.Add(Me.Button3)
+        Me.Panel1.Controls.Add(Me.cmdCreateExcelFile)
         Me.Panel1.Controls.Add(Me.cmdClose)
         Me.Panel1.Controls.Add(Me.cmdUpdateDeviceList)
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Top
@@ -129,7 +129,7 @@ Partial Class frmMain
     Public WithEvents CommonDialog1Open As System.Windows.Forms.OpenFileDialog
     Public WithEvents cmdUpdateDeviceList As System.Windows.Forms.Button
     Public WithEvents cmdClose As System.Windows.Forms.Button
-    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents cmdCreateExcelFile As System.Windows.Forms.Button
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Label1 As System.Windows.Forms.Label
 #End Region

@@ -88,9 +88,9 @@ Public Class frmMain
 
                     ' The Excel button is enabled only after a successful read. It starts disabled
                     ' on load, so Buf_W is filled before the sheet is built.
-                    Button3.Enabled = True
+                    cmdCreateExcelFile.Enabled = True
 
-                    Button3.BackColor = Color.LightGreen
+                    cmdCreateExcelFile.BackColor = Color.LightGreen
 
 
                 Else
@@ -118,7 +118,7 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         'Update dialog
 
-        Button3.Enabled = False
+        cmdCreateExcelFile.Enabled = False
 
     End Sub
 
@@ -151,7 +151,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub cmdCreateExcelFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateExcelFile.Click
 
         xlWorkBook = xlApp.Workbooks.Add
         ' Excel is shown before filling so the sheet stays open for the user after this form

@@ -56,7 +56,7 @@ Public Class JobTests
                 Look.Stop()
                 Dim Main = Application.OpenForms.OfType(Of frmMain)().Single()
                 Title = Main.Text
-                ExcelEnabled = Button(Main, "Button3").Enabled
+                ExcelEnabled = Button(Main, "cmdCreateExcelFile").Enabled
                 Main.Close()
             End Sub
         Look.Start()
@@ -81,7 +81,7 @@ Public Class JobTests
         Assert.Equal({"ANALYZER-A", "ANALYZER-B"}, Form.cmbDevice.Items.Cast(Of String)())
         Assert.Equal({Prompt, "DATA WAS READ SUCCESSFULLY"}, Messages)
         Assert.Equal(Sent, Buf_W.Take(1320))
-        Assert.True(Button(Form, "Button3").Enabled)
+        Assert.True(Button(Form, "cmdCreateExcelFile").Enabled)
         Form.Close()
     End Sub
 
@@ -97,7 +97,7 @@ Public Class JobTests
             Dim Form As New frmMain
             Assert.Equal(Failure.Messages, Download(Form, Failure.Devices))
             Assert.Equal(Failure.Listed, Form.cmbDevice.Items.Count)
-            Assert.False(Button(Form, "Button3").Enabled)
+            Assert.False(Button(Form, "cmdCreateExcelFile").Enabled)
             Form.Close()
         Next
     End Sub
@@ -117,7 +117,7 @@ Public Class JobTests
         Dim Shown = Console.Out
         Console.SetOut(Printed)
         Try
-            Button(Form, "Button3").PerformClick()
+            Button(Form, "cmdCreateExcelFile").PerformClick()
         Finally
             Console.SetOut(Shown)
         End Try
