@@ -242,15 +242,15 @@ Public Class frmMain
         xlWorkSheet.Rows("2:110").HorizontalAlignment = Excel.Constants.xlRight
 
 
-        Dim buf_customer(10), buf_customer_tech(1) As Byte
+        Dim buf_text(10) As Byte
 
         Dim i, j, index, k, record, column As Integer
 
 
-        Dim new_customer As String = 0
-        Dim new_customer_tech As String = 0
-        Dim old_customer As String
-        Dim customer_tech_superheat As Integer
+        Dim new_customer As String = ""
+        Dim new_technician As String = ""
+        Dim old_date As String
+        Dim raw_reading As Integer
         Dim chars As String
 
         index = 0
@@ -263,7 +263,7 @@ Public Class frmMain
 
                 For i = 0 To 10
 
-                    buf_customer(i) = Buf_W(index)
+                    buf_text(i) = Buf_W(index)
 
 
                     index = index + 1
@@ -271,7 +271,7 @@ Public Class frmMain
                 Next
 
 
-                chars = System.Text.Encoding.ASCII.GetString(buf_customer)
+                chars = System.Text.Encoding.ASCII.GetString(buf_text)
 
                 ' Record r starts at sheet row 3 + 10*r, and its entry j lands on row 3 + 10*r +
                 ' j, so rows 3 to 102 hold all 100 entries.
@@ -282,7 +282,7 @@ Public Class frmMain
 
                 Else
 
-                    new_customer_tech = chars
+                    new_technician = chars
 
                 End If
 
@@ -304,14 +304,13 @@ Public Class frmMain
 
                     If index > 22 Then
 
-                        chars = old_customer
+                        chars = old_date
 
                     End If
 
                 End If
 
-                ' This holds the last date text written, not a customer.
-                old_customer = chars
+                old_date = chars
 
                 index = index + 3
 
@@ -320,15 +319,15 @@ Public Class frmMain
                 'type column
 
                 xlWorkSheet.Range("A3").Offset(10 * record + j, 0).Value = new_customer
-                xlWorkSheet.Range("A3").Offset(10 * record + j, 1).Value = new_customer_tech
+                xlWorkSheet.Range("A3").Offset(10 * record + j, 1).Value = new_technician
 
 
-                'get superheat
+                'get the four readings
                 For k = 0 To 3
 
-                    customer_tech_superheat = 256 * Buf_W(index) + Buf_W(index + 1)
+                    raw_reading = 256 * Buf_W(index) + Buf_W(index + 1)
 
-                    Dim dblTot As Single = customer_tech_superheat / 10
+                    Dim reading As Single = raw_reading / 10
 
 
                     xlWorkSheet.Range("D3").Offset(10 * record + j, k).Value = " "
@@ -338,7 +337,7 @@ Public Class frmMain
                     ' blank written above.
                     If Buf_W(index) < 127 Then
 
-                        xlWorkSheet.Range("D3").Offset(10 * record + j, k).Value = dblTot
+                        xlWorkSheet.Range("D3").Offset(10 * record + j, k).Value = reading
 
                     End If
 
