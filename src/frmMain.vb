@@ -15,7 +15,7 @@ Public Class frmMain
     Private Sub cmdUpdateDeviceList_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdUpdateDeviceList.Click
 
         Dim NumDevices, NumBytesRead As Integer
-        Dim StringBuffer(256) As Byte
+        Dim StringBuffer(SI_MAX_DEVICE_STRLEN) As Byte
         Dim Value As Short
         Dim TempString As String
 
@@ -27,10 +27,10 @@ Public Class frmMain
         Status = SI_GetNumDevices(NumDevices)
 
 
-        If (Status = 0) Then
+        If (Status = SI_SUCCESS) Then
             ' Get the product string for device
             For Value = 0 To NumDevices - 1
-                Status = SI_GetProductString(Value, StringBuffer(0), 0)
+                Status = SI_GetProductString(Value, StringBuffer(0), SI_RETURN_SERIAL_NUMBER)
                 TempString = ConvertToVBString(StringBuffer)
                 cmbDevice.Items.Insert(Value, TempString)
             Next Value
@@ -46,7 +46,7 @@ Public Class frmMain
 
             ' We have selected a device. Let's connect to the device.
             Status = SI_Open(cmbDevice.SelectedIndex, hUSBDevice)
-            If (Status = 0) Then
+            If (Status = SI_SUCCESS) Then
                 ' Set the timeout. It's set to 10 seconds.
                 Status = SI_SetTimeouts(10000, 10000)
 

@@ -94,7 +94,7 @@ Module modFileTransfer
         cpCounter = 0
         ' Stops at the first zero byte or after 256 bytes, the SI_MAX_DEVICE_STRLEN limit, so the
         ' argument must be indexable up to its terminator or to index 255.
-        Do While cpCounter < 256 AndAlso Str_Renamed(cpCounter) <> 0
+        Do While cpCounter < SI_MAX_DEVICE_STRLEN AndAlso Str_Renamed(cpCounter) <> 0
             VBStr = VBStr & Chr(Str_Renamed(cpCounter))
             cpCounter = cpCounter + 1
         Loop
