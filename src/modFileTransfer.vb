@@ -84,7 +84,7 @@ Module modFileTransfer
     ''' Late binding under Option Strict Off lets this take a byte array held as Object, and Chr
     ''' turns each byte into one character.
     ''' </summary>
-    Public Function ConvertToVBString(ByRef Str_Renamed As Object) As Object
+    Public Function ConvertToVBString(ByRef Buffer As Object) As Object
         'VB string operations are less likely to have memory problems
 
         Dim VBStr As String
@@ -94,8 +94,8 @@ Module modFileTransfer
         cpCounter = 0
         ' Stops at the first zero byte or after 256 bytes, the SI_MAX_DEVICE_STRLEN limit, so the
         ' argument must be indexable up to its terminator or to index 255.
-        Do While cpCounter < SI_MAX_DEVICE_STRLEN AndAlso Str_Renamed(cpCounter) <> 0
-            VBStr = VBStr & Chr(Str_Renamed(cpCounter))
+        Do While cpCounter < SI_MAX_DEVICE_STRLEN AndAlso Buffer(cpCounter) <> 0
+            VBStr = VBStr & Chr(Buffer(cpCounter))
             cpCounter = cpCounter + 1
         Loop
 
@@ -128,11 +128,8 @@ Module modFileTransfer
     Public Function DeviceRead(ByRef Buffer() As Byte, ByRef dwSize As Integer, ByRef lpdwBytesRead As Integer) As Boolean
 
 
-        Dim dwBytesRead As Integer
         Dim s As Short
 
-
-        dwBytesRead = 0
 
         'read the data from the serial port
         s = SI_Read(hUSBDevice, Buffer(0), dwSize, lpdwBytesRead, 0)
@@ -161,7 +158,7 @@ Module modFileTransfer
 
             'get a byte
             If EOF(FileNum) = False Then
-                Byte_read = InputString((FileNum), 1)
+                Byte_read = InputString(FileNum, 1)
 
                 If Byte_read <> "" Then
                     Buffer(ByteIndex) = Asc(Byte_read)
